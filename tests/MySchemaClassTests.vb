@@ -1,0 +1,45 @@
+' Both tests change the current directory and the console, so they stay in this one class.
+Public Class MySchemaClassTests
+    Private ReadOnly dir As String = Directory.CreateTempSubdirectory().FullName
+
+    ' Runs the program as its start does, in this test's own directory, on a schema whose
+    ' complex type has the given name; returns what it printed.
+    Private Function Run(typeName As String) As String
+        Dim schema = <xs:schema xmlns:xs="http://www.w3.org/2001/XMLSchema">
+                         <xs:element name="address" type="AddressType"/>
+                         <xs:complexType name=<%= typeName %>>
+                             <xs:sequence>
+                                 <xs:element name="street" type="xs:string"/>
+                                 <xs:element name="city" type="xs:string"/>
+                             </xs:sequence>
+                         </xs:complexType>
+                     </xs:schema>
+        schema.Save(Path.Combine(dir, "in.xsd"))
+        Dim output As New StringWriter()
+        Dim standardOutput = Console.Out
+        Dim previous = Directory.GetCurrentDirectory()
+        Directory.SetCurrentDirectory(dir)
+        Console.SetOut(output)
+        Try
+            MySchemaClass.Main({"in.xsd"})
+        Finally
+            Console.SetOut(standardOutput)
+            Directory.SetCurrentDirectory(previous)
+        End Try
+        Return output.ToString()
+    End Function
+
+    <Fact>
+    Sub AppendsProvinceInitialsToAddressType()
+        Assert.Equal("", Run("AddressType"))
+        Dim xs As XNamespace = "http://www.w3.org/2001/XMLSchema"
+        Dim written = XDocument.Load(Path.Combine(dir, "out.xsd"))
+        Assert.Equal("provinceInitials", written.Descendants(xs + "sequence").Single().Elements().Last().@name)
+    End Sub
+
+    <Fact>
+    Sub ReportsMissingAddressTypeAndWritesNothing()
+        Assert.Equal("No complex type called [AddressType] found." & Environment.NewLine, Run("addressType"))
+        Assert.False(File.Exists(Path.Combine(dir, "out.xsd")))
+    End Sub
+End Class

@@ -30,11 +30,11 @@ Class MySchemaClass
             provinceInitials.Name = "provinceInitials"
             Dim stringSType as XmlSchemaSimpleType = New XmlSchemaSimpleType()
             Dim stringRestriction as XmlSchemaSimpleTypeRestriction = New XmlSchemaSimpleTypeRestriction()
-            stringRestriction.BaseTypeName = New XmlQualifiedName("String", "http://www.w3.org/2001/XMLSchema")
+            stringRestriction.BaseTypeName = New XmlQualifiedName("string", "http://www.w3.org/2001/XMLSchema")
             stringSType.Content = stringRestriction
             provinceInitials.SchemaType = stringSType
             Dim patternFacet as XmlSchemaPatternFacet = New XmlSchemaPatternFacet()
-            patternFacet.Value = "(A-Z){2}"
+            patternFacet.Value = "[A-Z]{2}"
             stringRestriction.Facets.Add(patternFacet)
             
             ' Assumes AddressType's content is a sequence; the new element is appended last, so

@@ -30,11 +30,20 @@ Public Class MySchemaClassTests
     End Function
 
     <Fact>
-    Sub AppendsProvinceInitialsToAddressType()
+    Sub AppendsTwoCapitalLettersProvinceInitialsToAddressType()
         Assert.Equal("", Run("AddressType"))
+        Dim outPath = Path.Combine(dir, "out.xsd")
         Dim xs As XNamespace = "http://www.w3.org/2001/XMLSchema"
-        Dim written = XDocument.Load(Path.Combine(dir, "out.xsd"))
+        Dim written = XDocument.Load(outPath)
         Assert.Equal("provinceInitials", written.Descendants(xs + "sequence").Single().Elements().Last().@name)
+        Dim schemas As New XmlSchemaSet()
+        schemas.Add(Nothing, outPath)
+        schemas.Compile()
+        Dim validate = Sub(initials As String) XDocument.Parse(
+            "<address><street/><city/><provinceInitials>" & initials & "</provinceInitials></address>").Validate(schemas, Nothing)
+        validate("ON")
+        Assert.Throws(Of XmlSchemaValidationException)(Sub() validate("on"))
+        Assert.Throws(Of XmlSchemaValidationException)(Sub() validate("ONT"))
     End Sub
 
     <Fact>
